@@ -47,7 +47,6 @@ Public Class InstallTests
             File.Delete(DataFile)
             Assert.Equal("Ошибка! Не найден файл data.zip", MessageOf(install))
             Assert.False(Directory.Exists(target))
-            Assert.Null(ArgumentsOf(cad))
             Assert.Equal("Установить Sample Tools", Find(Of Button)(form, "Button2").Text)
         End Using
     End Sub

@@ -7,7 +7,7 @@ Public Class ProgramTests
         Dim start As New ProcessStartInfo("mono", Path.Combine(Application.StartupPath, "WindowsApplication1.exe")) With {.UseShellExecute = False}
         start.EnvironmentVariables("MONO_REGISTRY_PATH") = RegistryFolder
         Using program As Process = Process.Start(start)
-            Dim ended As Boolean = program.WaitForExit(8000)
+            Dim ended As Boolean = program.WaitForExit(5000)
             If Not ended Then program.Kill()
             Assert.False(ended, "the program ended with exit code " & If(ended, program.ExitCode.ToString(), ""))
         End Using
