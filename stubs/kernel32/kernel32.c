@@ -102,10 +102,6 @@ int GetPrivateProfileStringA(const char *section, const char *key, const char *d
             break;
         }
     }
-    if (size <= 0) {
-        free(text);
-        return 0;
-    }
     if (value_end - value > size - 1) {
         value_end = value + size - 1;
         /* UTF-8 continuation bytes are 10xxxxxx: never cut before one. */
