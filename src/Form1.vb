@@ -175,6 +175,7 @@ Public Class Form1
 
             Catch ex As Exception
             End Try
+            If myKey IsNot Nothing Then myKey.Close()
         Next
 
     End Sub
@@ -253,8 +254,9 @@ Public Class Form1
         PrintLine(1, s)
 
         FileClose(1)
-        ' The /b switch makes the CAD run install.scr at startup.
-        Process.Start(TextBox1.Text, "/b " & TextBox3.Text & "\install.scr")
+        ' The /b switch makes the CAD run install.scr at startup; the quotes keep a folder with
+        ' spaces in one argument.
+        Process.Start(TextBox1.Text, "/b " & Chr(34) & TextBox3.Text & "\install.scr" & Chr(34))
 
         ' Locks the inputs once the CAD is started and turns Button2 into a close button, which
         ' the check at the top of the handler relies on.
@@ -272,9 +274,10 @@ Public Class Form1
         If myfolder.ShowDialog = Windows.Forms.DialogResult.OK Then
             TextBox3.Text = myfolder.SelectedPath
             ' A fixed subfolder is appended. For a drive root, "D:\" + "\bridanex" gives
-            ' "D:\\bridanex", and the Replace collapses that to "D:\bridanex".
+            ' "D:\\bridanex", and the Replace collapses that to "D:\bridanex". It skips the first
+            ' character, so that a network path keeps its leading "\\".
             TextBox3.Text = TextBox3.Text & "\bridanex"
-            TextBox3.Text = TextBox3.Text.Replace("\\", "\")
+            TextBox3.Text = TextBox3.Text.Substring(0, 1) & TextBox3.Text.Substring(1).Replace("\\", "\")
         End If
     End Sub
 

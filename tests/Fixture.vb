@@ -59,11 +59,11 @@ Module Fixture
         End Using
     End Sub
 
-    ' A program in a folder of its own that writes the arguments it was started with into
-    ' args.txt beside it.
+    ' A program in a folder of its own that writes the arguments it was started with, each in
+    ' brackets, into args.txt beside it.
     Function MakeRecordingProgram(name As String) As String
         Dim program As String = Path.Combine(NewFolder(), name)
-        File.WriteAllText(program, "#!/bin/sh" & vbLf & "echo ""$@"" > ""$(dirname ""$0"")/args.txt""" & vbLf)
+        File.WriteAllText(program, "#!/bin/sh" & vbLf & "{ for a; do printf '[%s]' ""$a""; done; echo; } > ""$(dirname ""$0"")/args.txt""" & vbLf)
         Process.Start("chmod", "+x " & program).WaitForExit()
         Return program
     End Function

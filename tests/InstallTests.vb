@@ -3,7 +3,7 @@ Public Class InstallTests
 
     <Fact>
     Public Sub Install_unpacks_the_data_file_writes_install_scr_and_starts_the_CAD()
-        Dim target As String = NewFolder()
+        Dim target As String = Path.Combine(NewFolder(), "sample tools")
         Dim cad As String = MakeRecordingProgram("zwcad.exe")
         Prepare("target_folder=" & target)
         MakeDataFile("sample.lsp", "lisp/sample_more.lsp", "docs/")
@@ -17,8 +17,7 @@ Public Class InstallTests
             Assert.True(Directory.Exists(Path.Combine(target, "docs")))
             Assert.Equal({"(load """ & target & "\\sample.lsp"")", "(sample_setup """ & target & """)"},
                          File.ReadAllLines(Path.Combine(target, "install.scr")))
-            ' Mono drops the backslash of "<folder>\install.scr" when it splits the arguments.
-            Assert.Equal("/b " & target & "install.scr", ArgumentsOf(cad))
+            Assert.Equal("[/b][" & target & "\install.scr]", ArgumentsOf(cad))
             For Each name In {"Button1", "Button3", "TextBox1", "TextBox3", "ListBox1"}
                 Assert.False(form.Controls.Find(name, True)(0).Enabled, name)
             Next
