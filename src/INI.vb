@@ -8,14 +8,14 @@ Public Class INI
             ' The 255-character buffer includes the terminator, so longer values come back
             ' truncated.
             Dim sTmp As String = Space(255)
-            Dim nized As Int32, sDefault, sFilename As String, sBuffer As Int32
+            Dim nChars As Int32, sDefault, sFilename As String, sBuffer As Int32
             sDefault = "ошибка INI"
             sBuffer = 255
             sFilename = Application.StartupPath & "\install.ini"
-            nized = GetPrivateProfileString(iniSection, iniKey, sDefault, sTmp, sBuffer, sFilename)
+            nChars = GetPrivateProfileString(iniSection, iniKey, sDefault, sTmp, sBuffer, sFilename)
             ' The API returns the number of characters copied, excluding the terminator, so this
             ' trims the space padding; a missing key returns the default text.
-            Return sTmp.Substring(0, nized)
+            Return sTmp.Substring(0, nChars)
         End Function
         Public Shared Sub Write(ByVal iniSection As String, ByVal iniKey As String, ByVal iniValue As String)
             Dim sFilename As String
