@@ -73,18 +73,18 @@ Public Class Form1
         Try
             Dim myRoot As Microsoft.Win32.RegistryKey
             Dim myKey As Microsoft.Win32.RegistryKey
-            Dim mySubKeyNames As String()
-            Dim mySubKeyName As String
+            Dim myValNames As String()
+            Dim myValName As String
 
             myRoot = My.Computer.Registry.ClassesRoot
             myKey = myRoot.OpenSubKey("Local Settings\Software\Microsoft\Windows\Shell\MuiCache")
-            mySubKeyNames = myKey.GetValueNames
-            For Each mySubKeyName In mySubKeyNames
+            myValNames = myKey.GetValueNames
+            For Each myValName In myValNames
                 ' Any MuiCache value name containing zwcad.exe is listed. Unlike the other
                 ' sources, file existence is not checked here.
-                If InStr(mySubKeyName.ToLower, "zwcad.exe") > 0 Then
-                    If Not ListBox1.Items.Contains(mySubKeyName) Then
-                        ListBox1.Items.Add(mySubKeyName.ToLower)
+                If InStr(myValName.ToLower, "zwcad.exe") > 0 Then
+                    If Not ListBox1.Items.Contains(myValName) Then
+                        ListBox1.Items.Add(myValName.ToLower)
                     End If
                 End If
             Next
@@ -96,25 +96,25 @@ Public Class Form1
         Try
             Dim myRoot As Microsoft.Win32.RegistryKey
             Dim myKey As Microsoft.Win32.RegistryKey
-            Dim mySubKeyName As String
+            Dim myIconPath As String
             myRoot = My.Computer.Registry.ClassesRoot
             myKey = myRoot.OpenSubKey("LispFile\DefaultIcon")
 
             ' An empty name reads the key's default value.
-            mySubKeyName = myKey.GetValue(vbNullString).ToString.ToLower
+            myIconPath = myKey.GetValue(vbNullString).ToString.ToLower
 
-            If InStr(mySubKeyName, "zwcad.exe") > 0 Then
+            If InStr(myIconPath, "zwcad.exe") > 0 Then
                 '''удаляем мусорные символы, которые иногда в значении ключа присутствуют
-                If InStr(mySubKeyName, "zwcad.exe,") > 0 Then
+                If InStr(myIconPath, "zwcad.exe,") > 0 Then
                     ' InStr is 1-based, so the kept length is its result plus 8, which ends right
                     ' after "zwcad.exe". Example: "c:\zw\zwcad.exe,0" gives InStr 7, keeps 15
                     ' chars, "c:\zw\zwcad.exe".
-                    mySubKeyName = mySubKeyName.Substring(0, InStr(mySubKeyName, "zwcad.exe,") + 8)
+                    myIconPath = myIconPath.Substring(0, InStr(myIconPath, "zwcad.exe,") + 8)
                 End If
 
-                If FileIO.FileSystem.FileExists(mySubKeyName) Then
-                    If Not ListBox1.Items.Contains(mySubKeyName) Then
-                        ListBox1.Items.Add(mySubKeyName)
+                If FileIO.FileSystem.FileExists(myIconPath) Then
+                    If Not ListBox1.Items.Contains(myIconPath) Then
+                        ListBox1.Items.Add(myIconPath)
                     End If
                 End If
             End If
