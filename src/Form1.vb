@@ -187,7 +187,6 @@ Public Class Form1
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
 
-        Dim pack As New installer_lisp_lib.files_to_file
         Dim str_path As String = Application.StartupPath
 
         ' After a successful launch this button reads "Закрыть", so a second click ends the
