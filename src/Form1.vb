@@ -180,7 +180,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub ListBox1_SelectedIndexChanged_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListBox1.SelectedIndexChanged
+    Private Sub ListBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListBox1.SelectedIndexChanged
         ' Choosing a detected CAD copies its path into the CAD path box that Button2 validates.
         TextBox1.Text = ListBox1.SelectedItem
     End Sub
