@@ -34,14 +34,14 @@ Public Class Form1
             If product_list(i) <> "" Then product_list_string = product_list_string & vbCrLf & product_list(i)
         Next
 
-        Dim tmp_path_refreg_info As String = ""
+        Dim registered_install_path As String = ""
 
         Try
             Dim regvalue As Object = My.Computer.Registry.GetValue(INI.Read("install", "target_folder_reg"), "INSTALLPATH", "")
             If Not regvalue = Nothing Then
-                tmp_path_refreg_info = regvalue.ToString()
+                registered_install_path = regvalue.ToString()
                 ' A registered path whose folder no longer exists counts as not installed.
-                If Directory.Exists(tmp_path_refreg_info) = False Then tmp_path_refreg_info = ""
+                If Directory.Exists(registered_install_path) = False Then registered_install_path = ""
             End If
 
         Catch ex As Exception
@@ -49,7 +49,7 @@ Public Class Form1
 
         ' No usable INSTALLPATH means a fresh install. An existing folder switches the form to
         ' update mode and proposes that folder.
-        If tmp_path_refreg_info = "" Then
+        If registered_install_path = "" Then
             Label2.Text = "путь для установки"
             Me.Text = "Установка " & INI.Read("install", "product_name")
             Button2.Text = "Установить " & INI.Read("install", "product_name")
@@ -58,7 +58,7 @@ Public Class Form1
             Label2.Text = "путь для обновления"
             Me.Text = "Обновление " & INI.Read("install", "product_name")
             Button2.Text = "Обновить " & INI.Read("install", "product_name")
-            TextBox3.Text = tmp_path_refreg_info
+            TextBox3.Text = registered_install_path
         End If
 
         TextBox2.Text = product_list_string
